@@ -394,6 +394,7 @@ Public Class frmReportsLogInfo
                                                 intValidDataFlag = 0
                                                 intDownClassification = 0
                                                 intUpClassification = 0
+                                                intTotalClassification = 0
                                             Else
                                                 intDownClassification = GetClassification(sngDownloadUsage)
                                                 intUpClassification = GetClassification(sngUploadUsage)
