@@ -43,16 +43,19 @@ Friend Module Helpers
 
 End Module
 
-' Answers every modal dialog that opens while it lives, and keeps their texts.
+' Answers every modal dialog that opens while it lives, and keeps their texts; with an action, the
+' action works the dialog instead.
 Friend Class DialogAnswerer
     Implements IDisposable
 
     Public ReadOnly Texts As New List(Of String)
     Private ReadOnly mAnswer As DialogResult
+    Private ReadOnly mAction As Action(Of Form)
     Private WithEvents mTimer As New Timer With {.Interval = 50}
 
-    Public Sub New(ByVal answer As DialogResult)
+    Public Sub New(ByVal answer As DialogResult, Optional ByVal action As Action(Of Form) = Nothing)
         mAnswer = answer
+        mAction = action
         mTimer.Start()
     End Sub
 
@@ -61,7 +64,7 @@ Friend Class DialogAnswerer
             If frm.Modal AndAlso frm.Visible Then
                 Dim fld As FieldInfo = frm.GetType().GetField("msgbox_text", BindingFlags.Instance Or BindingFlags.NonPublic)
                 Texts.Add(If(fld Is Nothing, frm.Text, CStr(fld.GetValue(frm))))
-                frm.DialogResult = mAnswer
+                If mAction Is Nothing Then frm.DialogResult = mAnswer Else mAction(frm)
             End If
         Next
     End Sub
