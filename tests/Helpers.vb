@@ -29,6 +29,23 @@ Friend Module Helpers
         End Try
     End Function
 
+    ' Points the Windows programs' stand-ins at a new log, and reads it once it holds every text.
+    Friend Function NewStubLog() As String
+        Dim strLog As String = Path.Combine(NewFolder("stublog"), "stub.log")
+        Environment.SetEnvironmentVariable("STUB_LOG", strLog)
+        Return strLog
+    End Function
+
+    Friend Function ReadStubLog(ByVal strLog As String, ByVal ParamArray texts() As String) As String
+        Dim strText As String = ""
+        For i As Integer = 1 To 100
+            If File.Exists(strLog) Then strText = File.ReadAllText(strLog)
+            If texts.All(Function(t) strText.Contains(t)) Then Exit For
+            Threading.Thread.Sleep(50)
+        Next
+        Return strText
+    End Function
+
     Friend Sub Click(ByVal frm As Object, ByVal strHandler As String)
         Run(frm, strHandler, frm, EventArgs.Empty)
     End Sub

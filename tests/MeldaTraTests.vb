@@ -159,4 +159,16 @@ Public Class MeldaTraTests
         Assert.That(Ctl(mForm, "lblPrevYMD").Text, [Is].Empty)
     End Sub
 
+    <Test>
+    Public Sub CmdOpen_HandsTheFolderToExplorer_CmdOpenMDBTheDatabaseFile()
+        Dim strFolder As String = NewFolder("open")
+        Dim strLog As String = NewStubLog()
+        Ctl(mForm, "TxtPath").Text = strFolder
+        Click(mForm, "CmdOpen_Click")
+        Assert.That(ReadStubLog(strLog, "explorer.exe"), [Is].EqualTo("explorer.exe " & strFolder & vbLf))
+        File.Delete(strLog)
+        Click(mForm, "CmdOpenMDB_Click")
+        Assert.That(ReadStubLog(strLog, "explorer.exe"), [Is].EqualTo("explorer.exe /select," & MdbFile & vbLf))
+    End Sub
+
 End Class

@@ -221,4 +221,38 @@ Public Class VellaRelTests
         Assert.That(dblSend.Take(59), [Is].EqualTo(Enumerable.Range(1, 59).Select(Function(i) CDbl(i))))
     End Sub
 
+    <Test>
+    Public Sub CmdLogOut_RRebootsAnythingElseShutsDown_NoDoesNothing()
+        Dim strLog As String = NewStubLog()
+        Using New DialogAnswerer(DialogResult.No)
+            Click(mPanel, "CmdLogOut_Click")
+        End Using
+        Ctl(mPanel, "CmdLogOut").Text = "r"
+        Using New DialogAnswerer(DialogResult.Yes)
+            Click(mPanel, "CmdLogOut_Click")
+            Assert.That(ReadStubLog(strLog, "shutdown.exe /r"), [Is].EqualTo("cmd.exe /c " & Path.Combine(AppPath(), "Reboot.bat") & vbLf & "  @echo off" & vbLf & "  shutdown.exe /r /t 0" & vbLf))
+            File.Delete(strLog)
+            Ctl(mPanel, "CmdLogOut").Text = "X"
+            Click(mPanel, "CmdLogOut_Click")
+        End Using
+        Assert.That(ReadStubLog(strLog, "shutdown.exe /s"), Does.Contain("ShutDown.bat").And.Contain("shutdown.exe /s /t 0"))
+    End Sub
+
+    <Test>
+    Public Sub HyperV_WritesItsBatOnlyWhenMissing_RunsItElevatedThenReboots()
+        Dim strOn As String = Path.Combine(AppPath(), "HyperVOn.bat"), strOff As String = Path.Combine(AppPath(), "HyperVOff.bat")
+        If File.Exists(strOn) Then File.Delete(strOn)
+        File.WriteAllText(strOff, "rem kept" & vbCrLf)
+        Dim strLog As String = NewStubLog()
+        Using New DialogAnswerer(DialogResult.Yes)
+            Click(mPanel, "CmdHyperOff_Click")
+            Assert.That(ReadStubLog(strLog, "shutdown.exe"), [Is].EqualTo("cmd.exe /c " & strOn & vbLf & "  @echo on" & vbLf & "  C:\Windows\System32\bcdedit.exe /set hypervisorlaunchtype off" & vbLf & "shutdown.exe /r /t 0" & vbLf))
+            File.Delete(strLog)
+            Click(mPanel, "CmdHyperOn_Click")
+            Assert.That(ReadStubLog(strLog, "shutdown.exe"), [Is].EqualTo("cmd.exe /c " & strOff & vbLf & "  rem kept" & vbLf & "shutdown.exe /r /t 0" & vbLf))
+        End Using
+        Assert.That(File.ReadAllLines(strOn), [Is].EqualTo({"@echo on", "C:\Windows\System32\bcdedit.exe /set hypervisorlaunchtype off"}))
+        Assert.That(File.ReadAllText(strOff), [Is].EqualTo("rem kept" & vbCrLf))
+    End Sub
+
 End Class
