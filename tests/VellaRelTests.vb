@@ -255,4 +255,11 @@ Public Class VellaRelTests
         Assert.That(File.ReadAllText(strOff), [Is].EqualTo("rem kept" & vbCrLf))
     End Sub
 
+    <Test>
+    Public Sub DriveLetter_DoubleClick_HandsTheDriveRootToExplorer()
+        Dim strLog As String = NewStubLog()
+        Click(mPanel, "lblDrvC_DoubleClick")
+        Assert.That(ReadStubLog(strLog, "explorer.exe"), [Is].EqualTo("explorer.exe C:\" & vbLf))
+    End Sub
+
 End Class

@@ -25,11 +25,13 @@ Module basFile
 
     ' Opens a folder, or the folder of a file with the file selected, in Explorer.
     Public Function pOpenExploer(ByVal strPath As String) As eRetCode
+        ' A backslash before the closing quote is doubled, so that it does not escape the quote ("C:\").
+        Dim strArg As String = """" & strPath & If(strPath.EndsWith("\"), "\", "") & """"
         Try
             If pChk_File(strPath) = eRetCode.successful Then
-                Process.Start("explorer.exe", "/select,""" & strPath & """")
+                Process.Start("explorer.exe", "/select," & strArg)
             Else
-                Process.Start("explorer.exe", """" & strPath & """")
+                Process.Start("explorer.exe", strArg)
             End If
             Return eRetCode.successful
         Catch ex As Exception
