@@ -82,10 +82,9 @@ Module basComm
 
     ' Runs a file elevated (runas); a .bat file goes through the command processor, as Windows does.
     Public Function pExecuteElevated(ByVal strFile As String, ByVal strArguments As String, ByVal strWorkFolder As String, ByVal bolWait As Boolean) As eRetCode
-        Dim psi As New ProcessStartInfo(strFile, strArguments)
-        If IO.Path.GetExtension(strFile).ToLower = ".bat" Then
-            psi = New ProcessStartInfo("cmd.exe", ("/c """ & strFile & """ " & strArguments).Trim)
-        End If
+        Dim psi As ProcessStartInfo = If(IO.Path.GetExtension(strFile).ToLower = ".bat",
+            New ProcessStartInfo("cmd.exe", ("/c """ & strFile & """ " & strArguments).Trim),
+            New ProcessStartInfo(strFile, strArguments))
         psi.Verb = "runas"
         psi.UseShellExecute = True
         If Not IsNull(strWorkFolder, True) Then psi.WorkingDirectory = strWorkFolder
