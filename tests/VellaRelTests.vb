@@ -256,10 +256,64 @@ Public Class VellaRelTests
     End Sub
 
     <Test>
-    Public Sub DriveLetter_DoubleClick_HandsTheDriveRootToExplorer()
+    Public Sub CmdLogOutTime_ZeroActsAtOnce_OtherwiseCountsDownToTheDeadline_CancelStopsIt()
+        Dim strLog As String = NewStubLog()
+        Dim pan As Panel = Ctl(mPanel, "PanShoutDown")
+        Ctl(mPanel, "CmdLogOutTime").Text = "0"
+        Using New DialogAnswerer(DialogResult.Yes)
+            Click(mPanel, "CmdLogOutTime_Click")
+        End Using
+        Assert.That(ReadStubLog(strLog, "shutdown.exe /s"), Does.Contain("ShutDown.bat").And.Contain("shutdown.exe /s /t 0"))
+        Assert.That(pan.Visible, [Is].False)
+        File.Delete(strLog)
+        Ctl(mPanel, "CmdLogOutTime").Text = "1"
+        Ctl(mPanel, "CmdLogOut").Text = "R"
+        Using New DialogAnswerer(DialogResult.Yes)
+            Click(mPanel, "CmdLogOutTime_Click")
+        End Using
+        Assert.That(pan.Visible, [Is].True)
+        Dim datDeadline As Date = CDate(Ctl(mPanel, "lblTimeShoutDown").Text)
+        Assert.That((datDeadline - Now).TotalSeconds, [Is].InRange(58, 60))
+        Assert.That(Ctl(mPanel, "lblTimeShoutDownDisp").Text, [Is].AnyOf(datDeadline.ToString("HH:mm:ss"), datDeadline.AddSeconds(1).ToString("HH:mm:ss")))
+        Click(mPanel, "Timer1_Tick")
+        Assert.That(Ctl(mPanel, "lblTimeLast").Text, Does.Match("^(59|60)秒後$"))
+        Assert.That(File.Exists(strLog), [Is].False, "nothing before the deadline")
+        Ctl(mPanel, "lblTimeShoutDown").Text = Now.AddSeconds(-1).ToString()
+        Click(mPanel, "Timer1_Tick")
+        Assert.That(ReadStubLog(strLog, "shutdown.exe /r"), Does.Contain("Reboot.bat").And.Contain("shutdown.exe /r /t 0"))
+        File.Delete(strLog)
+        Click(mPanel, "CmdCancel_Click")
+        Assert.That(pan.Visible, [Is].False)
+        Click(mPanel, "Timer1_Tick")
+        Threading.Thread.Sleep(500)
+        Assert.That(File.Exists(strLog), [Is].False, "cancelled")
+    End Sub
+
+    <Test>
+    Public Sub CmdOpenAndCmdClose_HandTheirMciCommandsToWinmm()
+        Dim strLog As String = NewStubLog()
+        Click(mPanel, "CmdOpen_Click")
+        Click(mPanel, "CmdClose_Click")
+        Assert.That(ReadStubLog(strLog), [Is].EqualTo("mciSendStringA Set CDAudio Door Open Wait" & vbLf & "mciSendStringA Set cdaudio door closed wait" & vbLf))
+        Assert.That(mPanel.Visible, [Is].True)
+    End Sub
+
+    <Test>
+    Public Sub CmdControlAndCmdTask_StartControlPanelAndTaskManager()
+        Dim strLog As String = NewStubLog()
+        Click(mPanel, "CmdControl_Click")
+        Click(mPanel, "CmdTask_Click")
+        Assert.That(ReadStubLog(strLog, "control", "taskmgr.exe"), Does.Contain("control " & vbLf).And.Contain("taskmgr.exe " & vbLf))
+    End Sub
+
+    <Test>
+    Public Sub DriveLetterAndCmdOpenLogFolder_HandTheirPathsToExplorer()
         Dim strLog As String = NewStubLog()
         Click(mPanel, "lblDrvC_DoubleClick")
         Assert.That(ReadStubLog(strLog, "explorer.exe"), [Is].EqualTo("explorer.exe C:\" & vbLf))
+        File.Delete(strLog)
+        Click(mPanel, "CmdOpenLogFolder_Click")
+        Assert.That(ReadStubLog(strLog, "explorer.exe"), [Is].EqualTo("explorer.exe " & Path.Combine(AppPath(), "log" & mPC) & vbLf))
     End Sub
 
 End Class
