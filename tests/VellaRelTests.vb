@@ -61,7 +61,7 @@ Public Class VellaRelTests
         Dim strFile As String = Path.Combine(AppPath(), "log" & mPC, Now.ToString("yyyyMM"), "logInfo_" & mPC & "_" & Now.ToString("yyyyMMdd") & ".csv")
         Dim lines() As String = File.ReadAllLines(strFile, Encoding.GetEncoding("Shift-JIS"))
         Assert.That(lines.Length, [Is].EqualTo(3))
-        Assert.That(lines(0), Does.StartWith("ComputerName <TAB> DateTime"))
+        Assert.That(lines(0), [Is].EqualTo(String.Join(vbTab, {"ComputerName", "DateTime", "CPU(%)", "Memory-Free(MB)", "Disk(%)", "LAN-Send(MB)", "LAN-Receive(MB)"})))
         Assert.That(lines(2).Split(ControlChars.Tab), [Has].Length.EqualTo(7))
         Assert.That(lines(2), Does.StartWith(mPC & vbTab & Now.ToString("yyyy/MM/dd ")))
         ' meldaTra reads what vellaRel writes.
@@ -207,6 +207,30 @@ Public Class VellaRelTests
     End Sub
 
     <Test>
+    Public Sub Tick_RebuildsTheAddedDriveRows_AndRefreshesAgainAfterAStepThrows()
+        Dim added = Function() mPanel.Controls.Cast(Of Control).Where(Function(c) LCase(c.Tag) = "add").ToList()
+        Dim oldRows As List(Of Control) = added()
+        Assume.That(oldRows, [Is].Not.Empty, "a fixed drive besides C")
+        Click(mPanel, "Timer1_Tick")
+        Click(mPanel, "Timer1_Tick")
+        Assert.That(added().Count, [Is].EqualTo(oldRows.Count))
+        Assert.That(oldRows.All(Function(c) c.IsDisposed), [Is].True)
+        Dim lbl As Label = Ctl(mPanel, "lblUserName")
+        Dim fail As EventHandler = Sub() Throw New InvalidOperationException()
+        lbl.Text = "x"
+        AddHandler lbl.TextChanged, fail
+        Click(mPanel, "Timer1_Tick")
+        RemoveHandler lbl.TextChanged, fail
+        lbl.Text = "x"
+        Click(mPanel, "Timer1_Tick")
+        Assert.That(lbl.Text, [Is].EqualTo(Environment.UserName))
+        Dim intLayouts As Integer = 0
+        AddHandler mPanel.Layout, Sub() intLayouts += 1
+        mPanel.PerformLayout()
+        Assert.That(intLayouts, [Is].EqualTo(1), "redraw is on again")
+    End Sub
+
+    <Test>
     Public Sub Samples_KeepASlidingWindowOf60()
         Dim history As Object = Ctl(mPanel, "minfMem")
         Do While Ctl(mPanel, "minfMem").intCount < 59
@@ -281,12 +305,15 @@ Public Class VellaRelTests
         Ctl(mPanel, "lblTimeShoutDown").Text = Now.AddSeconds(-1).ToString()
         Click(mPanel, "Timer1_Tick")
         Assert.That(ReadStubLog(strLog, "shutdown.exe /r"), Does.Contain("Reboot.bat").And.Contain("shutdown.exe /r /t 0"))
+        Assert.That(pan.Visible, [Is].False, "the countdown ends")
         File.Delete(strLog)
+        Click(mPanel, "Timer1_Tick")
+        pan.Visible = True
         Click(mPanel, "CmdCancel_Click")
         Assert.That(pan.Visible, [Is].False)
         Click(mPanel, "Timer1_Tick")
         Threading.Thread.Sleep(500)
-        Assert.That(File.Exists(strLog), [Is].False, "cancelled")
+        Assert.That(File.Exists(strLog), [Is].False, "run once, and cancelled")
     End Sub
 
     <Test>

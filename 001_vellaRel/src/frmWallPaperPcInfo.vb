@@ -42,7 +42,7 @@ Public Class frmWallPaperPcInfo
     Private minfMem As minfMemHistory
 
     Private Declare Function MciSendString Lib "winmm.dll" Alias "mciSendStringA" (<Runtime.InteropServices.MarshalAs(Runtime.InteropServices.UnmanagedType.LPStr)> ByVal lpszCommand As String, <Runtime.InteropServices.MarshalAs(Runtime.InteropServices.UnmanagedType.LPStr)> ByRef lpszReturnString As String, ByVal cchReturn As Integer, ByVal hwndCallback As Integer) As Integer
-    Private Declare Sub Sleep Lib "kernel32" (ByVal dwMilliseconds As Long)
+    Private Declare Sub Sleep Lib "kernel32" (ByVal dwMilliseconds As Integer)
 
     Public Structure minfMemory
         Dim dblFree As Double
@@ -214,6 +214,8 @@ Public Class frmWallPaperPcInfo
                     ' The deadline is stored as text in the hidden label and parsed back with
                     ' CDate on every tick. "r" means reboot; any other text means shutdown.
                     If CDate(lblTimeShoutDown.Text) < Now Then
+                        ' Hiding the panel ends the countdown, so the batch runs only once.
+                        PanShoutDown.Visible = False
                         If CmdLogOut.Text.ToLower = "r" Then
                             basComm.pOSRebootBat()
                         Else
@@ -226,8 +228,9 @@ Public Class frmWallPaperPcInfo
                 End If
             Catch ex As Exception
             Finally
-                ' The timer is re-enabled even if a step above throws. Without this, a failure
-                ' would stop all refreshing.
+                ' The timer, the busy flag and redraw are restored even if a step above throws.
+                ' Without this, a failure would stop all refreshing.
+                If mbolRun = True Then pControlRedrawOn(Me) : mbolRun = False
                 Timer1.Enabled = True
             End Try
         End If
@@ -308,9 +311,12 @@ Public Class frmWallPaperPcInfo
         mbolRun = True
         Timer1.Enabled = False
         LstShare.Visible = False
-        GetPcInfo()
-        Timer1.Enabled = True
-        mbolRun = False
+        Try
+            GetPcInfo()
+        Finally
+            Timer1.Enabled = True
+            mbolRun = False
+        End Try
     End Sub
 
     Private Sub lblCompName_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles lblCompName.MouseDown
@@ -738,7 +744,8 @@ Public Class frmWallPaperPcInfo
         Dim intKCount As Integer = 0, intKTop As Integer = lblCDrv.Top
         Dim intCount As Integer = -1
         Dim enumCtrls As System.Collections.IEnumerator
-        enumCtrls = Me.Controls.GetEnumerator
+        ' A copy is enumerated, so removing a label does not skip the one after it.
+        enumCtrls = New ArrayList(Me.Controls).GetEnumerator
         Do While enumCtrls.MoveNext()
             ctlCon = DirectCast(enumCtrls.Current, Control)
             intCount = intCount + 1
@@ -747,6 +754,7 @@ Public Class frmWallPaperPcInfo
                 ' stack a new set of drive rows.
                 If LCase(ctlCon.Tag) = "add" Then
                     Me.Controls.Remove(ctlCon)
+                    ctlCon.Dispose()
                 End If
             End If
         Loop
@@ -916,7 +924,7 @@ Public Class frmWallPaperPcInfo
     Private Sub PutGraph()
         Dim intLetS As Integer = 0
         Dim sngWk As Double = 0
-        Dim intPicUnitX As Double = PicG.Width / (minfMem.intMaxCount - 1), intPicUnitY1 As Double = 0, intPicY2 As Double = PicG.Height
+        Dim intPicUnitX As Double = PicG.Width / minfMem.intMaxCount, intPicUnitY1 As Double = 0, intPicY2 As Double = PicG.Height
         Dim objGraph As Graphics = Graphics.FromImage(PicG.Image)
         Dim objPenBase As New Pen(Color.Blue, 1)
         Dim objPenCPU As New Pen(Color.Red, 1)
@@ -939,7 +947,7 @@ Public Class frmWallPaperPcInfo
                 intPicUnitY1 = PicG.Height / sngWk
                 objGraph.FillRectangle(Brushes.Black, 0, 0, PicG.Width, PicG.Height)
                 '線種を設定
-                objPenBase = New Pen(Color.Gray, 1)
+                objPenBase.Dispose() : objPenBase = New Pen(Color.Gray, 1)
 
                 ' A gray vertical grid line is drawn every 4 samples, at indexes 0, 4, …, 56.
                 For intLetS = 0 To minfMem.intMaxCount Step 4
@@ -950,6 +958,7 @@ Public Class frmWallPaperPcInfo
                     objGraph.DrawLine(objPenBase, arrTop, arrLeft)
                 Next
 
+                objPenBase.Dispose() : objPenCPU.Dispose() : objPenDisk.Dispose() : objPenSend.Dispose() : objPenReceived.Dispose()
                 objPenBase = New Pen(lblMemoryFree.ForeColor(), 1) : objPenCPU = New Pen(lblACPU.ForeColor(), 1)
                 objPenDisk = New Pen(lblADisk.ForeColor(), 1) : objPenSend = New Pen(lblSend.ForeColor(), 1)
                 objPenReceived = New Pen(lblReceived.ForeColor(), 1)
@@ -998,6 +1007,8 @@ Public Class frmWallPaperPcInfo
                 Next
             End If
         End If
+        objPenBase.Dispose() : objPenCPU.Dispose() : objPenDisk.Dispose() : objPenSend.Dispose() : objPenReceived.Dispose()
+        objGraph.Dispose()
         ' Drawing goes into PicG.Image, which does not repaint by itself, so Invalidate is needed.
         PicG.Invalidate()
     End Sub
@@ -1143,11 +1154,18 @@ Public Class frmWallPaperPcInfo
     End Sub
 
     Private Sub CmdGetAppList_Click(sender As Object, e As EventArgs) Handles CmdGetAppList.Click
-        Dim mgr As New UpdateSessionClass()
-        Dim searcher As IUpdateSearcher = mgr.CreateUpdateSearcher()
-        ' The Windows Update search runs synchronously on the UI thread. The form does not respond
-        ' until it returns.
-        Dim result As ISearchResult = searcher.Search("IsInstalled=1 and Type='Software'")
+        Dim result As ISearchResult
+        Try
+            Dim mgr As New UpdateSessionClass()
+            Dim searcher As IUpdateSearcher = mgr.CreateUpdateSearcher()
+            ' The Windows Update search runs synchronously on the UI thread. The form does not respond
+            ' until it returns.
+            result = searcher.Search("IsInstalled=1 and Type='Software'")
+        Catch ex As Exception
+            ' A disabled update service or a failed search is reported, and the clipboard is kept.
+            MsgBox(ex.Message, MsgBoxStyle.Critical, "確認")
+            Exit Sub
+        End Try
         Dim sb As New System.Text.StringBuilder()
         ' All titles are listed first, then all KB IDs, and the clipboard is replaced with the
         ' result.
@@ -1288,7 +1306,7 @@ Public Class frmWallPaperPcInfo
             sw = New System.IO.StreamWriter(strFile, True, System.Text.Encoding.GetEncoding("Shift-JIS"))
             ' The header line is written only when the day's file did not exist before this call.
             If bolFirst = True Then
-                strWk = "ComputerName <TAB> DateTime <TAB> CPU(%) <TAB> Memory-Free(MB) <TAB> Disk(%) <TAB> LAN-Send(MB) <TAB> LAN-Receive(MB)"
+                strWk = "ComputerName" & vbTab & "DateTime" & vbTab & "CPU(%)" & vbTab & "Memory-Free(MB)" & vbTab & "Disk(%)" & vbTab & "LAN-Send(MB)" & vbTab & "LAN-Receive(MB)"
                 sw.WriteLine(strWk)
             End If
             strWk = mComputerName
