@@ -42,7 +42,7 @@ Public Class MeldaTraTests
 
     Private Sub DayFile(ByVal strFile As String, ByVal ParamArray rows() As String)
         Directory.CreateDirectory(Path.GetDirectoryName(strFile))
-        File.WriteAllLines(strFile, {"ComputerName <TAB> DateTime <TAB> CPU(%) <TAB> Memory-Free(MB) <TAB> Disk(%) <TAB> LAN-Send(MB) <TAB> LAN-Receive(MB)"}.Concat(rows).ToArray, mSJIS)
+        File.WriteAllLines(strFile, {String.Join(vbTab, {"ComputerName", "DateTime", "CPU(%)", "Memory-Free(MB)", "Disk(%)", "LAN-Send(MB)", "LAN-Receive(MB)"})}.Concat(rows).ToArray, mSJIS)
     End Sub
 
     Private Function Import(ByVal strFolder As String, ByVal strFrom As String, ByVal strTo As String) As List(Of String)
@@ -127,6 +127,21 @@ Public Class MeldaTraTests
         Assert.That(IsDate(Ctl(mForm, "lblPrevYMD").Text), [Is].True)
         Assert.That(Ctl(mForm, "objProgressBar").Visible, [Is].False)
         Assert.That(Ctl(mForm, "CmdStart").Enabled, [Is].True)
+    End Sub
+
+    <Test>
+    Public Sub CmdStart_AnUndatedRowOrAFailedInsert_KeepsTheRestOfTheFile_AndTheFailureIsShown()
+        Dim strFolder As String = NewFolder("faults")
+        Sql("CREATE TRIGGER cpu_max BEFORE INSERT ON T_PCINFO WHEN NEW.CPU使用率 > 100 BEGIN SELECT RAISE(ABORT, 'CPU over 100'); END")
+        DayFile(Path.Combine(strFolder, "a.csv"),
+                "PC3" & vbTab & "no date" & vbTab & "1" & vbTab & "1" & vbTab & "1" & vbTab & "1" & vbTab & "1",
+                "PC3" & vbTab & "2026/12/14 11:00:00" & vbTab & "150" & vbTab & "1" & vbTab & "1" & vbTab & "1" & vbTab & "1",
+                "PC3" & vbTab & "2026/12/14 12:00:00" & vbTab & "1" & vbTab & "1" & vbTab & "1" & vbTab & "1" & vbTab & "1")
+        Dim texts As List(Of String) = Import(strFolder, "09", "18")
+        Assert.That(Row("no date"), [Is].EqualTo("PC3|-|0|-|0|1.0|1.0|1.0|2.0|1|1|3|0|1"))
+        Assert.That(Row("2026/12/14 12:00:00"), Does.StartWith("PC3|2026/12/14|12|"))
+        Assert.That(Sql("SELECT COUNT(*) FROM T_PCINFO"), [Is].EqualTo(2))
+        Assert.That(texts, Has.Count.EqualTo(2).And.Some.Contains("CPU over 100"))
     End Sub
 
     <Test>

@@ -337,6 +337,7 @@ Public Class frmReportsLogInfo
                     '
                     For i = 0 To strCSVFiles.Length - 1
                         structFileInfo = pGetFileInfo(strCSVFiles(i), False)
+                        Dim sr As System.IO.StreamReader = Nothing
                         Try
                             objProgressBar.Value = i
                             Application.DoEvents() '-- msg check
@@ -353,7 +354,7 @@ Public Class frmReportsLogInfo
                             '   csvファイルオープン
                             Dim stream As System.IO.Stream = New System.IO.FileStream(strCSVFile, IO.FileMode.Open)
                             ' Log files are read as Shift-JIS.
-                            Dim sr As New System.IO.StreamReader(stream, System.Text.Encoding.GetEncoding("Shift-JIS"))
+                            sr = New System.IO.StreamReader(stream, System.Text.Encoding.GetEncoding("Shift-JIS"))
 
                             '
                             '   csvファイル読込ループ
@@ -457,7 +458,7 @@ Public Class frmReportsLogInfo
                                             cmd.Parameters.AddWithValue("@コンピュータ名", strComName)
                                             strSQL &= " ,?"
                                             cmd.Parameters.AddWithValue("@年月日時間", strSplitDate(1))
-                                            strSQL &= " ,'" & CDate(strSplitDate(1)).ToString("yyyy/MM/dd") & "'"
+                                            strSQL &= " ,'" & If(IsDate(strSplitDate(1)), CDate(strSplitDate(1)).ToString("yyyy/MM/dd"), "-") & "'"
                                             If IsDate(strSplitDate(1)) Then
                                                 ' The hour is written as a two-digit numeric
                                                 ' literal, so 9 becomes 09.
@@ -489,16 +490,18 @@ Public Class frmReportsLogInfo
                                             strSQL &= " , " & intValidDataFlag.ToString
                                             strSQL &= " ) "
                                             cmd.CommandText = strSQL
-                                            ' A failed insert does not stop the file. Its message
-                                            ' is kept only in rMsg and reading continues with the
-                                            ' next line.
+                                            ' A failed insert does not stop the file and is not
+                                            ' counted as a row. Like a failed file it counts as an
+                                            ' error, so the first one in a run shows a message
+                                            ' box, and reading continues with the next line.
                                             Try
                                                 cmd.ExecuteNonQuery()
+                                                dblRow = dblRow + 1
                                             Catch ex As Exception
-                                                rMsg = ex.Message
+                                                longErrCount = longErrCount + 1
+                                                rMsg = "ImportPcInfLogCSVToMDB.レコード追加でエラーがありました." & vbNewLine & " " & ex.Message & vbNewLine & "のエラーがありました."
+                                                If longErrCount = 1 Then MessageBox.Show(Me, rMsg, "確認", MessageBoxButtons.OK, MessageBoxIcon.Warning)
                                             End Try
-                                            '
-                                            dblRow = dblRow + 1
                                         End If
                                         strPrevComName = strComName
 
@@ -511,9 +514,10 @@ Public Class frmReportsLogInfo
                             '
 
                         Catch ex As Exception
-                            ' An exception ends the current file, and the loop moves on to the
-                            ' next one. Only the first such error in a run shows a message box,
-                            ' and later ones are only counted.
+                            ' An exception ends and closes the current file, and the loop moves on
+                            ' to the next one. Only the first such error in a run shows a message
+                            ' box, and later ones are only counted.
+                            If sr IsNot Nothing Then sr.Close()
                             longErrCount = longErrCount + 1
                             If longErrCount = 1 Then
                                 rMsg = "ImportPcInfLogCSVToMDB.レコード追加でエラーがありました."
