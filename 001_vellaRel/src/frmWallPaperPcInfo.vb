@@ -113,7 +113,7 @@ Public Class frmWallPaperPcInfo
         LstShare.Visible = False
         lblMessage.Visible = False
         Me.objToolTip.SetToolTip(Me.lblOSversion, "version:" & pGetAppVersion)
-        lblCompName.Text = System.Environment.MachineName.ToString
+        lblCompName.Text = System.Environment.MachineName
         lblUserName.Text = System.Environment.UserName
         lblIpAddress.Text = pGetIpAddress()
         lblOSversion.Text = pGetOSVersion(eOsVersion.win2000)
@@ -1087,7 +1087,7 @@ Public Class frmWallPaperPcInfo
     Private Sub GetPcInfo()
         SetDriveInfo()
         SetMemoryDiskInfo()
-        lblCompName.Text = System.Environment.MachineName.ToString
+        lblCompName.Text = System.Environment.MachineName
         lblUserName.Text = System.Environment.UserName
         lblIpAddress.Text = pGetIpAddress()
         lblTime.Text = basComm.pGetSyetemUpTime
@@ -1313,11 +1313,11 @@ Public Class frmWallPaperPcInfo
             strWk = strWk & vbTab & dtNow.ToString("yyyy/MM/dd HH:mm:ss")
             ' The log columns are read back from the display labels with their units stripped.
             ' Changing a label's format changes the log content.
-            strWk = strWk & vbTab & lblACPU.Text.ToString.Replace("%", "").Trim
-            strWk = strWk & vbTab & lblMemoryFree.Text.ToString.Replace("MB", "").Trim
-            strWk = strWk & vbTab & lblADisk.Text.ToString.Replace("%", "").Trim
-            strWk = strWk & vbTab & lblSend.Text.ToString.Trim
-            strWk = strWk & vbTab & lblReceived.Text.ToString.Trim
+            strWk = strWk & vbTab & lblACPU.Text.Replace("%", "").Trim
+            strWk = strWk & vbTab & lblMemoryFree.Text.Replace("MB", "").Trim
+            strWk = strWk & vbTab & lblADisk.Text.Replace("%", "").Trim
+            strWk = strWk & vbTab & lblSend.Text.Trim
+            strWk = strWk & vbTab & lblReceived.Text.Trim
             sw.WriteLine(strWk)
             sw.Close()
         Catch ex As Exception

@@ -386,8 +386,8 @@ Public Class frmReportsLogInfo
                                             intValidDataFlag = 1
                                             ' Thousands separators such as "1,234" are removed
                                             ' before the number conversion.
-                                            sngUploadUsage = pIn2Number(strSplitDate(5).ToString.Replace(",", ""))
-                                            sngDownloadUsage = pIn2Number(strSplitDate(6).ToString.Replace(",", ""))
+                                            sngUploadUsage = pIn2Number(strSplitDate(5).Replace(",", ""))
+                                            sngDownloadUsage = pIn2Number(strSplitDate(6).Replace(",", ""))
                                             sngTotalUsage = sngDownloadUsage + sngUploadUsage
 
                                             '--- Negative Check---
@@ -477,9 +477,9 @@ Public Class frmReportsLogInfo
                                             ' as literals with three decimals. For example,
                                             ' 12.3456 becomes 12.346. Thousands separators are
                                             ' stripped before conversion.
-                                            strSQL &= " , " & pIn2Number(strSplitDate(2).ToString.Replace(",", "")).ToString("0.000") '-- CPU使用率
-                                            strSQL &= " , " & pIn2Number(strSplitDate(3).ToString.Replace(",", "")).ToString("0.000") '-- 空きメモリ
-                                            strSQL &= " , " & pIn2Number(strSplitDate(4).ToString.Replace(",", "")).ToString("0.000") '-- ディスクIO使用率
+                                            strSQL &= " , " & pIn2Number(strSplitDate(2).Replace(",", "")).ToString("0.000") '-- CPU使用率
+                                            strSQL &= " , " & pIn2Number(strSplitDate(3).Replace(",", "")).ToString("0.000") '-- 空きメモリ
+                                            strSQL &= " , " & pIn2Number(strSplitDate(4).Replace(",", "")).ToString("0.000") '-- ディスクIO使用率
                                             strSQL &= " , " & sngUploadUsage.ToString("0.000")   'ここで処理したデータが入ります    '-- 送信
                                             strSQL &= " , " & sngDownloadUsage.ToString("0.000") 'ここで処理したデータが入ります    '-- 受信
                                             strSQL &= " , " & sngTotalUsage.ToString("0.000")    'ここで処理したデータが入ります    '-- 送受信
