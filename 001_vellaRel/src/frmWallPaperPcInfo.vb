@@ -1028,7 +1028,6 @@ Public Class frmWallPaperPcInfo
                 minfCPU.NextValue()
                 mbolinfCpu = True
             Catch ex As Exception
-                Dim msg As String = ex.Message
                 Return 0
             End Try
         End If
@@ -1187,16 +1186,16 @@ Public Class frmWallPaperPcInfo
     End Sub
 
     Private Sub GetSaveFormControlSetting(ByVal eGetSave As eGetSave)
-        Dim strFolder As String, strFullPath As String
+        Dim strFolder As String
         Dim strFileName As String, strWk As String
-        Dim intLet As Integer, intRet As Integer
+        Dim intRet As Integer
         Dim srFile As System.IO.StreamReader, strKey As String, strValue As String
         Dim sngData As Double, bColor As System.Drawing.Color
-        Dim bolUCase As Boolean, intWk As Integer
+        Dim bolUCase As Boolean
         strFolder = pGetPath2Galratec() & "\" & pGetApp2RouteName
         strFileName = Me.Name & "_Setting.ini"
-        strWk = "" : intRet = 0 : strValue = "" : strFullPath = ""
-        sngData = 0 : bolUCase = False : intWk = 0
+        strWk = "" : intRet = 0 : strValue = ""
+        sngData = 0 : bolUCase = False
 
         pCreatePath(strFolder)
         strFileName = strFolder & "\" & strFileName

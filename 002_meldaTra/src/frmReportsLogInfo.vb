@@ -140,7 +140,6 @@ Public Class frmReportsLogInfo
         Dim strFilePathFolderName As String
         Dim strBuf As String                'ファイル読込バッファ
         Dim intLoc As Integer = 0           'コロン位置
-        Dim dblExec As Double = 0           '整数変換カンマ前文字列
         Dim strID As String                 '項目ID
         Dim strCheck As String = ""         '設定値
         Dim bolCheck As Boolean = False     '設定可能値
@@ -266,23 +265,18 @@ Public Class frmReportsLogInfo
         Dim strSQL As String = ""                                       ' 実行するSQL文
         Dim cmd As New OleDbCommand                                     ' SQL実行用オブジェクト
 
-        Dim reader As OleDbDataReader = Nothing                         ' データーリーダー
         Dim longErrCount As Integer = 0
         Dim strBuf As String = ""                                       ' バッファ
         Dim datWork As Date = Now()                                     ' 作業領域（日付）
         Dim strSplitDate() As String = Nothing
         Dim datStart As Date = Now()                                    '
-        Dim longFiles As Long = 0                                       ' 処理ファイル数
         Dim dblRowUp As Double = 0                                      '
         Dim dblRow As Double = 0                                        '
-        Dim dblCntAdd As Double = 0                                     '
 
         Dim strComName As String = ""                                   ' コンピュータ名
         Dim strPrevComName As String = ""                               ' 前回レコードキー
         Dim strBikou As String = ""                                     ' 備考
         Dim structFileInfo As New pinfFile '                            ' ファイル情報構造体
-        Dim dblDiskIoUsage As Double = 0                                ' ディスクIO使用率
-        Dim longCPUusage As Long = 0                                    ' CPU usage
         Dim intTargetDay As Integer = 0                                 ' 対象時間
         Dim intDayOfWeek As Integer = 0                                 ' 曜日番号
         Dim sngDownloadUsage As Single = 0                              ' 受信
@@ -588,12 +582,11 @@ Public Class frmReportsLogInfo
     ''' <summary>
     ''' 分類番号判定
     ''' </summary>
-    ''' <param name="sgnNum">対象数値</param>
+    ''' <param name="sngNumber">対象数値</param>
     ''' <returns> 分類番号 </returns>
     ''' <remarks>PC'状況データ分析データ用</remarks> 
-    Private Function GetClassification(ByVal sgnNum As Single) As Integer
+    Private Function GetClassification(ByVal sngNumber As Single) As Integer
 
-        Dim sngNumber As Single = sgnNum
         Dim intClassification As Integer = 1  ' 分類番号
 
         ' The first matching Case wins, so a boundary value falls in the lower band and the class

@@ -101,8 +101,4 @@ Namespace System.Data.OleDb
         End Sub
     End Class
 
-    ' Declared by meldaTra; nothing reads through it.
-    Public Class OleDbDataReader
-    End Class
-
 End Namespace
