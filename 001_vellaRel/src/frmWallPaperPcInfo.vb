@@ -57,7 +57,7 @@ Public Class frmWallPaperPcInfo
         Dim intMaxCount As Integer
         Dim infMem() As minfMemory
         Dim infSwap() As minfMemory
-        Dim intCpuIdle() As Double, intDiskIdle() As Double
+        Dim dblCpuUsage() As Double, dblDiskUsage() As Double
         Dim dblNetSendPar() As Double
         Dim dblNetReceivedPar() As Double
         Dim dblNetSendMB() As Double
@@ -140,8 +140,8 @@ Public Class frmWallPaperPcInfo
             .intCount = -1
             ReDim .infMem(.intMaxCount)
             ReDim .infSwap(.intMaxCount)
-            ReDim .intCpuIdle(.intMaxCount)
-            ReDim .intDiskIdle(.intMaxCount)
+            ReDim .dblCpuUsage(.intMaxCount)
+            ReDim .dblDiskUsage(.intMaxCount)
             ReDim .dblNetReceivedPar(.intMaxCount)
             ReDim .dblNetSendPar(.intMaxCount)
             ReDim .dblNetReceivedMB(.intMaxCount)
@@ -804,7 +804,7 @@ Public Class frmWallPaperPcInfo
     Private Sub SetMemoryDiskInfo()
         Dim infMem As minfMemory = Nothing, infSwap As minfMemory = Nothing, infNet As pinfNetworkVolume = Nothing, infNetRet As pinfNetworkVolume = Nothing
         Dim listInfNet As IList = New List(Of pinfNetworkVolume)
-        Dim bolNic As Boolean = False, intIdleTime As Integer = 0, intDiskIdle As Integer = 0
+        Dim bolNic As Boolean = False, intCpuUsage As Integer = 0, intDiskUsage As Integer = 0
         Dim ii As Integer = 0
         Dim strNicName As String = lblNicName.Text, bolNicMessage As Boolean = False, strMessage As String = ""
         Try
@@ -828,7 +828,7 @@ Public Class frmWallPaperPcInfo
             End If
             minfMem.intCount = minfMem.intCount + 1
 
-            intIdleTime = GetPerformance2CPUIdlePar() : intDiskIdle = GetPerformance2DiskIdlePar()
+            intCpuUsage = GetPerformance2CPUUsagePar() : intDiskUsage = GetPerformance2DiskUsagePar()
 
             listInfNet = pGetNetDataVolume()
             ' With exactly one NIC, that NIC is used and the saved name is overridden. With
@@ -853,8 +853,8 @@ Public Class frmWallPaperPcInfo
                 For ii = 0 To minfMem.intMaxCount - 1
                     minfMem.infMem(ii) = minfMem.infMem(ii + 1)
                     minfMem.infSwap(ii) = minfMem.infSwap(ii + 1)
-                    minfMem.intCpuIdle(ii) = minfMem.intCpuIdle(ii + 1)
-                    minfMem.intDiskIdle(ii) = minfMem.intDiskIdle(ii + 1)
+                    minfMem.dblCpuUsage(ii) = minfMem.dblCpuUsage(ii + 1)
+                    minfMem.dblDiskUsage(ii) = minfMem.dblDiskUsage(ii + 1)
 
                     minfMem.dblNetReceivedPar(ii) = minfMem.dblNetReceivedPar(ii + 1)
                     minfMem.dblNetSendPar(ii) = minfMem.dblNetSendPar(ii + 1)
@@ -864,8 +864,8 @@ Public Class frmWallPaperPcInfo
             End If
             minfMem.infMem(minfMem.intCount) = infMem
             minfMem.infSwap(minfMem.intCount) = infSwap
-            minfMem.intCpuIdle(minfMem.intCount) = intIdleTime
-            minfMem.intDiskIdle(minfMem.intCount) = intDiskIdle
+            minfMem.dblCpuUsage(minfMem.intCount) = intCpuUsage
+            minfMem.dblDiskUsage(minfMem.intCount) = intDiskUsage
             ' The network slots are written only when a NIC is matched. Otherwise the slot at
             ' intCount keeps whatever the shift left there.
             If strNicName = "" Then
@@ -924,7 +924,7 @@ Public Class frmWallPaperPcInfo
     Private Sub PutGraph()
         Dim intLetS As Integer = 0
         Dim sngWk As Double = 0
-        Dim intPicUnitX As Double = PicG.Width / minfMem.intMaxCount, intPicUnitY1 As Double = 0, intPicY2 As Double = PicG.Height
+        Dim dblPicUnitX As Double = PicG.Width / minfMem.intMaxCount, dblPicUnitY1 As Double = 0, dblPicY2 As Double = PicG.Height
         Dim objGraph As Graphics = Graphics.FromImage(PicG.Image)
         Dim objPenBase As New Pen(Color.Blue, 1)
         Dim objPenCPU As New Pen(Color.Red, 1)
@@ -932,7 +932,7 @@ Public Class frmWallPaperPcInfo
         Dim objPenReceived As New Pen(Color.Blue, 2)
         Dim objPenSend As New Pen(Color.Blue, 2)
         Dim intSy As Integer = 0, intSy1 As Integer = 0, intSx As Integer = 0, intSx1 As Integer = 0
-        Dim arrTop As New Point(0, 10), arrLeft As New Point(10, 0)
+        Dim objPointFrom As New Point(0, 10), objPointTo As New Point(10, 0)
         If minfMem.intCount = -1 Then
         Else
             If minfMem.infSwap(0).dblMax = 0 And minfMem.infMem(0).dblMax = 0 Then
@@ -944,66 +944,66 @@ Public Class frmWallPaperPcInfo
                 Else
                     sngWk = minfMem.infMem(0).dblMax
                 End If
-                intPicUnitY1 = PicG.Height / sngWk
+                dblPicUnitY1 = PicG.Height / sngWk
                 objGraph.FillRectangle(Brushes.Black, 0, 0, PicG.Width, PicG.Height)
                 '線種を設定
                 objPenBase.Dispose() : objPenBase = New Pen(Color.Gray, 1)
 
                 ' A gray vertical grid line is drawn every 4 samples, at indexes 0, 4, …, 56.
                 For intLetS = 0 To minfMem.intMaxCount Step 4
-                    intSx = intLetS * intPicUnitX
-                    arrTop = New Point(intSx, 0)
-                    arrLeft = New Point(intSx, intPicY2)
+                    intSx = intLetS * dblPicUnitX
+                    objPointFrom = New Point(intSx, 0)
+                    objPointTo = New Point(intSx, dblPicY2)
 
-                    objGraph.DrawLine(objPenBase, arrTop, arrLeft)
+                    objGraph.DrawLine(objPenBase, objPointFrom, objPointTo)
                 Next
 
                 objPenBase.Dispose() : objPenCPU.Dispose() : objPenDisk.Dispose() : objPenSend.Dispose() : objPenReceived.Dispose()
                 objPenBase = New Pen(lblMemoryFree.ForeColor(), 1) : objPenCPU = New Pen(lblACPU.ForeColor(), 1)
                 objPenDisk = New Pen(lblADisk.ForeColor(), 1) : objPenSend = New Pen(lblSend.ForeColor(), 1)
                 objPenReceived = New Pen(lblReceived.ForeColor(), 1)
-                lblACPU.Text = Format(minfMem.intCpuIdle(minfMem.intCount), "0.0") & "%"
-                lblADisk.Text = Format(minfMem.intDiskIdle(minfMem.intCount), "0.0") & "%"
+                lblACPU.Text = Format(minfMem.dblCpuUsage(minfMem.intCount), "0.0") & "%"
+                lblADisk.Text = Format(minfMem.dblDiskUsage(minfMem.intCount), "0.0") & "%"
                 lblSend.Text = Format(minfMem.dblNetSendMB(minfMem.intCount), "#,##0.000")
                 lblReceived.Text = Format(minfMem.dblNetReceivedMB(minfMem.intCount), "#,##0.000")
                 ' Each segment joins sample i to i+1, so nothing is drawn until intCount is at
                 ' least 1.
                 For intLetS = 0 To minfMem.intCount - 1
-                    intSx = intLetS * intPicUnitX
-                    intSx1 = (intLetS + 1) * intPicUnitX
+                    intSx = intLetS * dblPicUnitX
+                    intSx1 = (intLetS + 1) * dblPicUnitX
 
-                    intSy = PicG.Height - (intPicUnitY1 * minfMem.infMem(intLetS).dblFree)
-                    intSy1 = PicG.Height - (intPicUnitY1 * minfMem.infMem(intLetS + 1).dblFree)
-                    arrTop = New Point(intSx, intSy)
-                    arrLeft = New Point(intSx1, intSy1)
-                    objGraph.DrawLine(objPenBase, arrTop, arrLeft)
+                    intSy = PicG.Height - (dblPicUnitY1 * minfMem.infMem(intLetS).dblFree)
+                    intSy1 = PicG.Height - (dblPicUnitY1 * minfMem.infMem(intLetS + 1).dblFree)
+                    objPointFrom = New Point(intSx, intSy)
+                    objPointTo = New Point(intSx1, intSy1)
+                    objGraph.DrawLine(objPenBase, objPointFrom, objPointTo)
 
                     ' CPU, disk and network percentages are scaled so that 90 reaches the top of
                     ' the graph. Example: with height 68, a value of 45 plots at y = 68 - 68*45/90
                     ' = 34.
-                    intSy = PicG.Height - (PicG.Height * minfMem.intCpuIdle(intLetS) / 90)
-                    intSy1 = PicG.Height - (PicG.Height * minfMem.intCpuIdle(intLetS + 1) / 90)
-                    arrTop = New Point(intSx, intSy)
-                    arrLeft = New Point(intSx1, intSy1)
-                    objGraph.DrawLine(objPenCPU, arrTop, arrLeft)
+                    intSy = PicG.Height - (PicG.Height * minfMem.dblCpuUsage(intLetS) / 90)
+                    intSy1 = PicG.Height - (PicG.Height * minfMem.dblCpuUsage(intLetS + 1) / 90)
+                    objPointFrom = New Point(intSx, intSy)
+                    objPointTo = New Point(intSx1, intSy1)
+                    objGraph.DrawLine(objPenCPU, objPointFrom, objPointTo)
 
-                    intSy = PicG.Height - (PicG.Height * minfMem.intDiskIdle(intLetS) / 90)
-                    intSy1 = PicG.Height - (PicG.Height * minfMem.intDiskIdle(intLetS + 1) / 90)
-                    arrTop = New Point(intSx, intSy)
-                    arrLeft = New Point(intSx1, intSy1)
-                    objGraph.DrawLine(objPenDisk, arrTop, arrLeft)
+                    intSy = PicG.Height - (PicG.Height * minfMem.dblDiskUsage(intLetS) / 90)
+                    intSy1 = PicG.Height - (PicG.Height * minfMem.dblDiskUsage(intLetS + 1) / 90)
+                    objPointFrom = New Point(intSx, intSy)
+                    objPointTo = New Point(intSx1, intSy1)
+                    objGraph.DrawLine(objPenDisk, objPointFrom, objPointTo)
 
                     intSy = PicG.Height - (PicG.Height * minfMem.dblNetReceivedPar(intLetS) / 90)
                     intSy1 = PicG.Height - (PicG.Height * minfMem.dblNetReceivedPar(intLetS + 1) / 90)
-                    arrTop = New Point(intSx, intSy)
-                    arrLeft = New Point(intSx1, intSy1)
-                    objGraph.DrawLine(objPenReceived, arrTop, arrLeft)
+                    objPointFrom = New Point(intSx, intSy)
+                    objPointTo = New Point(intSx1, intSy1)
+                    objGraph.DrawLine(objPenReceived, objPointFrom, objPointTo)
 
                     intSy = PicG.Height - (PicG.Height * minfMem.dblNetSendPar(intLetS) / 90)
                     intSy1 = PicG.Height - (PicG.Height * minfMem.dblNetSendPar(intLetS + 1) / 90)
-                    arrTop = New Point(intSx, intSy)
-                    arrLeft = New Point(intSx1, intSy1)
-                    objGraph.DrawLine(objPenSend, arrTop, arrLeft)
+                    objPointFrom = New Point(intSx, intSy)
+                    objPointTo = New Point(intSx1, intSy1)
+                    objGraph.DrawLine(objPenSend, objPointFrom, objPointTo)
                 Next
             End If
         End If
@@ -1014,7 +1014,7 @@ Public Class frmWallPaperPcInfo
     End Sub
 
     '動作速度の計測/CPU
-    Public Function GetPerformance2CPUIdlePar() As Double
+    Public Function GetPerformance2CPUUsagePar() As Double
         Dim varWk As Double = 0, intCount As Integer = 0
         '   staticクラスかインスタンスを作成する必要あり
         If mbolinfCpu = False Then
@@ -1052,7 +1052,7 @@ Public Class frmWallPaperPcInfo
     End Function
 
     '動作速度の計測/HD
-    Public Function GetPerformance2DiskIdlePar() As Double
+    Public Function GetPerformance2DiskUsagePar() As Double
         Dim varWk As Double = 0, intCount As Integer = 0
         '   staticクラスかインスタンスを作成する必要あり
         If mbolinfDisk = False Then
