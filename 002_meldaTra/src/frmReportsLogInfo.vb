@@ -268,7 +268,7 @@ Public Class frmReportsLogInfo
         Dim longErrCount As Integer = 0
         Dim strBuf As String = ""                                       ' バッファ
         Dim datWork As Date = Now()                                     ' 作業領域（日付）
-        Dim strSplitDate() As String = Nothing
+        Dim strSplitData() As String = Nothing
         Dim datStart As Date = Now()                                    '
         Dim dblRowUp As Double = 0                                      '
         Dim dblRow As Double = 0                                        '
@@ -277,7 +277,7 @@ Public Class frmReportsLogInfo
         Dim strPrevComName As String = ""                               ' 前回レコードキー
         Dim strBikou As String = ""                                     ' 備考
         Dim structFileInfo As New pinfFile '                            ' ファイル情報構造体
-        Dim intTargetDay As Integer = 0                                 ' 対象時間
+        Dim intTargetHour As Integer = 0                                ' 対象時間
         Dim intDayOfWeek As Integer = 0                                 ' 曜日番号
         Dim sngDownloadUsage As Single = 0                              ' 受信
         Dim sngUploadUsage As Single = 0                                ' 送信
@@ -367,21 +367,21 @@ Public Class frmReportsLogInfo
                                     If strBuf <> "" Then
 
                                         ' split chk
-                                        strSplitDate = strBuf.Split(ControlChars.Tab)
+                                        strSplitData = strBuf.Split(ControlChars.Tab)
                                         ' Only lines with exactly 7 tab-separated fields are
                                         ' stored, and any other line is skipped without a message.
                                         ' The fields are: 0 computer name, 1 timestamp, 2 CPU
                                         ' usage, 3 free memory, 4 disk IO usage, then two network
                                         ' usage figures.
-                                        If strSplitDate.Length = 7 Then
+                                        If strSplitData.Length = 7 Then
                                             '-- Kye set ---
-                                            strComName = strSplitDate(0)
+                                            strComName = strSplitData(0)
                                             intTargetInclusionFlag = 1
                                             intValidDataFlag = 1
                                             ' Thousands separators such as "1,234" are removed
                                             ' before the number conversion.
-                                            sngUploadUsage = pIn2Number(strSplitDate(5).Replace(",", ""))
-                                            sngDownloadUsage = pIn2Number(strSplitDate(6).Replace(",", ""))
+                                            sngUploadUsage = pIn2Number(strSplitData(5).Replace(",", ""))
+                                            sngDownloadUsage = pIn2Number(strSplitData(6).Replace(",", ""))
                                             sngTotalUsage = sngDownloadUsage + sngUploadUsage
 
                                             '--- Negative Check---
@@ -396,14 +396,14 @@ Public Class frmReportsLogInfo
                                                 intTotalClassification = GetClassification(sngTotalUsage)
                                             End If
                                             '--- DateTime Check---
-                                            If IsDate(strSplitDate(1)) Then
-                                                datWork = CDate(strSplitDate(1))
+                                            If IsDate(strSplitData(1)) Then
+                                                datWork = CDate(strSplitData(1))
                                                 ' "HH" is the 24-hour clock, so 14:05 gives hour 14.
-                                                intTargetDay = pIn2Number(datWork.ToString("HH")) ' 対象時間取得
+                                                intTargetHour = pIn2Number(datWork.ToString("HH")) ' 対象時間取得
                                                 ' DayOfWeek runs from Sunday = 0 to Saturday = 6.
                                                 intDayOfWeek = datWork.DayOfWeek ' 曜日番号取得
                                             Else
-                                                intTargetDay = 0
+                                                intTargetHour = 0
                                             End If
                                             ' A start hour of 99 flags every row for aggregation.
                                             ' Otherwise the row hour must lie in the inclusive
@@ -413,7 +413,7 @@ Public Class frmReportsLogInfo
                                             ' no row.
                                             If intTimeFrom = 99 Then
                                                 intTargetInclusionFlag = 1
-                                            ElseIf intTimeFrom <= intTargetDay And intTimeEnd >= intTargetDay Then
+                                            ElseIf intTimeFrom <= intTargetHour And intTimeEnd >= intTargetHour Then
                                                 intTargetInclusionFlag = 1
                                             Else
                                                 intTargetInclusionFlag = 0
@@ -451,12 +451,12 @@ Public Class frmReportsLogInfo
                                             strSQL &= "  ?"
                                             cmd.Parameters.AddWithValue("@コンピュータ名", strComName)
                                             strSQL &= " ,?"
-                                            cmd.Parameters.AddWithValue("@年月日時間", strSplitDate(1))
-                                            strSQL &= " ,'" & If(IsDate(strSplitDate(1)), CDate(strSplitDate(1)).ToString("yyyy/MM/dd"), "-") & "'"
-                                            If IsDate(strSplitDate(1)) Then
+                                            cmd.Parameters.AddWithValue("@年月日時間", strSplitData(1))
+                                            strSQL &= " ,'" & If(IsDate(strSplitData(1)), CDate(strSplitData(1)).ToString("yyyy/MM/dd"), "-") & "'"
+                                            If IsDate(strSplitData(1)) Then
                                                 ' The hour is written as a two-digit numeric
                                                 ' literal, so 9 becomes 09.
-                                                strSQL &= " , " & intTargetDay.ToString("00")
+                                                strSQL &= " , " & intTargetHour.ToString("00")
                                                 ' "ddd" gives the culture's abbreviated day name. It
                                                 ' stays in place only until the calendar update
                                                 ' below replaces it for dates found there.
@@ -471,9 +471,9 @@ Public Class frmReportsLogInfo
                                             ' as literals with three decimals. For example,
                                             ' 12.3456 becomes 12.346. Thousands separators are
                                             ' stripped before conversion.
-                                            strSQL &= " , " & pIn2Number(strSplitDate(2).Replace(",", "")).ToString("0.000") '-- CPU使用率
-                                            strSQL &= " , " & pIn2Number(strSplitDate(3).Replace(",", "")).ToString("0.000") '-- 空きメモリ
-                                            strSQL &= " , " & pIn2Number(strSplitDate(4).Replace(",", "")).ToString("0.000") '-- ディスクIO使用率
+                                            strSQL &= " , " & pIn2Number(strSplitData(2).Replace(",", "")).ToString("0.000") '-- CPU使用率
+                                            strSQL &= " , " & pIn2Number(strSplitData(3).Replace(",", "")).ToString("0.000") '-- 空きメモリ
+                                            strSQL &= " , " & pIn2Number(strSplitData(4).Replace(",", "")).ToString("0.000") '-- ディスクIO使用率
                                             strSQL &= " , " & sngUploadUsage.ToString("0.000")   'ここで処理したデータが入ります    '-- 送信
                                             strSQL &= " , " & sngDownloadUsage.ToString("0.000") 'ここで処理したデータが入ります    '-- 受信
                                             strSQL &= " , " & sngTotalUsage.ToString("0.000")    'ここで処理したデータが入ります    '-- 送受信
