@@ -19,7 +19,7 @@ Friend Module Helpers
         End Try
     End Function
 
-    ' Calls a member of one of the programs' modules, e.g. Module(GetType(frmX), "basComm", "pGetAppPath").
+    ' Calls a member of one of the programs' modules, e.g. ModuleCall(GetType(frmX), "basComm", "pGetAppPath").
     Friend Function ModuleCall(ByVal formType As Type, ByVal strModule As String, ByVal strName As String, ByVal ParamArray args() As Object) As Object
         Dim t As Type = formType.Assembly.GetType(formType.Namespace & "." & strModule)
         Try
