@@ -1190,7 +1190,7 @@ Public Class frmWallPaperPcInfo
         Dim strFileName As String, strWk As String
         Dim intRet As Integer
         Dim srFile As System.IO.StreamReader, strKey As String, strValue As String
-        Dim sngData As Double, bColor As System.Drawing.Color
+        Dim sngData As Double
         Dim bolUCase As Boolean
         strFolder = pGetPath2Galratec() & "\" & pGetApp2RouteName
         strFileName = Me.Name & "_Setting.ini"
@@ -1218,7 +1218,6 @@ Public Class frmWallPaperPcInfo
                             ' Every value is parsed as a number whether or not its key is numeric.
                             ' Only the keys that use sngData depend on that parse.
                             sngData = pIn2Numeric(strWk)
-                            bColor = System.Drawing.ColorTranslator.FromOle(CInt(sngData))
                             If UCase(strWk) = "TRUE" Then bolUCase = True Else bolUCase = False
                             Select Case strKey
                                 Case "SHOUTDOWN_NUM:"

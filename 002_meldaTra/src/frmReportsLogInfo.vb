@@ -142,7 +142,6 @@ Public Class frmReportsLogInfo
         Dim intLoc As Integer = 0           'コロン位置
         Dim strID As String                 '項目ID
         Dim strCheck As String = ""         '設定値
-        Dim bolCheck As Boolean = False     '設定可能値
         strFilePathFolderName = pAdd_PathFile(strPath2GalratecAppSettingExeRoute, pGetApp2RouteExecuteName() & "_" & Me.Name & ".ini") 'データ
         If bolGet = eGetSave.eGet Then
             '-- 設定値の復元
@@ -168,11 +167,6 @@ Public Class frmReportsLogInfo
                                 strID = Mid(strBuf, 1, intLoc)
                                 '設定値
                                 strCheck = Mid(strBuf, intLoc + 1)
-                                If UCase(strCheck) = "TRUE" Then
-                                    bolCheck = True
-                                Else
-                                    bolCheck = False
-                                End If
                                 '-- 設定の復元
                                 Select Case strID
                                     Case "FOLDER_NAME:"
@@ -229,7 +223,6 @@ Public Class frmReportsLogInfo
         ' message for the user is returned through rMsg.
         MDBConnect = eRetCode.failed
 
-        Dim bolDBconnected As Boolean = False
         Dim strMDBFile As String
         ' データベース接続
         strMDBFile = GetMDBFileFull()
@@ -238,7 +231,6 @@ Public Class frmReportsLogInfo
             rMsg = "指定のファイルが存在していません."
             rMsg &= vbNewLine & "管理者に連絡してください."
         Else
-            bolDBconnected = True                                           ' OK
             pRetVal = pOLEDBConnectDB(strMDBFile, mDBConn, "", "", False)   ' DB Connect
         End If
         If pRetVal = eRetCode.failed Then
@@ -274,7 +266,6 @@ Public Class frmReportsLogInfo
         Dim dblRow As Double = 0                                        '
 
         Dim strComName As String = ""                                   ' コンピュータ名
-        Dim strPrevComName As String = ""                               ' 前回レコードキー
         Dim strBikou As String = ""                                     ' 備考
         Dim structFileInfo As New pinfFile '                            ' ファイル情報構造体
         Dim intTargetHour As Integer = 0                                ' 対象時間
@@ -497,8 +488,6 @@ Public Class frmReportsLogInfo
                                                 If longErrCount = 1 Then MessageBox.Show(Me, rMsg, "確認", MessageBoxButtons.OK, MessageBoxIcon.Warning)
                                             End Try
                                         End If
-                                        strPrevComName = strComName
-
                                     End If
                                 End If
 
